@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" Inherits="admin_pstrength_Default" ViewStateEncryptionMode="Always" CodeFile="Default.aspx.vb" %>
+<%@ Page Language="VB" AutoEventWireup="false" Inherits="admin_pstrength_Default" ViewStateEncryptionMode="Always" CodeBehind="Default.aspx.vb" %>
 
 <!DOCTYPE html>
 

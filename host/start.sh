@@ -1,0 +1,16 @@
+#!/bin/bash
+# Builds the site and serves it on 127.0.0.1:${PORT:-8080}: nginx in front of Mono's FastCGI server.
+set -e
+cd "$(dirname "$0")/.."
+root=$PWD
+port=${PORT:-8080}
+dotnet build src/App.vbproj -nologo -v q
+dotnet build stubs/Host/Host.vbproj -nologo -v q
+[ -f src/App_Data/Passwordstate.db ] || sqlite3 src/App_Data/Passwordstate.db < src/App_Data/Passwordstate.sql
+pkill -f fastcgi-mono-server4 || true
+[ -f /tmp/pstrength-nginx.pid ] && nginx -s stop -c /tmp/pstrength-nginx.conf 2>/dev/null || true
+export PATH=$root/stubs:$PATH MONO_IOMAP=all
+nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 < /dev/null > /tmp/pstrength-mono.log 2>&1 &
+sed "s#ROOT#$root/src#; s#PORT#$port#" host/nginx.conf > /tmp/pstrength-nginx.conf
+nginx -c /tmp/pstrength-nginx.conf < /dev/null > /dev/null 2>&1
+echo "http://127.0.0.1:$port/admin/pstrength/Default.aspx"

@@ -1,0 +1,1 @@
+<%@ Application Language="VB" Inherits="ASP.global_asax" ClassName="Global_Application" %>
