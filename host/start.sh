@@ -9,7 +9,7 @@ dotnet build stubs/Host/Host.vbproj -nologo -v q
 [ -f src/App_Data/Passwordstate.db ] || sqlite3 src/App_Data/Passwordstate.db < src/App_Data/Passwordstate.sql
 pkill -f fastcgi-mono-server4 || true
 [ -f /tmp/pstrength-nginx.pid ] && nginx -s stop -c /tmp/pstrength-nginx.conf 2>/dev/null || true
-export PATH=$root/stubs:$PATH MONO_IOMAP=all
+export PATH=$root/stubs:$PATH
 nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 < /dev/null > /tmp/pstrength-mono.log 2>&1 &
 sed "s#ROOT#$root/src#; s#PORT#$port#" host/nginx.conf > /tmp/pstrength-nginx.conf
 nginx -c /tmp/pstrength-nginx.conf < /dev/null > /dev/null 2>&1

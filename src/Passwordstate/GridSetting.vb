@@ -4,10 +4,9 @@ Namespace Passwordstate
     Public Class GridSetting
 
         Public Shared Sub SaveGridSettings(gridName As String, screenResolution As String, grid As RadGrid, pageSize As Integer)
-            Dim values() As Object = {pageSize, CStr(HttpContext.Current.Session("UserID")), gridName, screenResolution & ""}
-            If Execute("UPDATE GridSettings SET PageSize = @p0 WHERE UserID = @p1 AND GridName = @p2 AND ScreenResolution = @p3", values) = 0 Then
-                Execute("INSERT INTO GridSettings (PageSize, UserID, GridName, ScreenResolution) VALUES (@p0, @p1, @p2, @p3)", values)
-            End If
+            Query("DELETE FROM GridSettings WHERE UserID = @p1 AND GridName = @p2 AND ScreenResolution = @p3;
+                   INSERT INTO GridSettings (PageSize, UserID, GridName, ScreenResolution) VALUES (@p0, @p1, @p2, @p3)",
+                  pageSize, CStr(HttpContext.Current.Session("UserID")), gridName, screenResolution & "")
         End Sub
 
         Public Shared Sub LoadGridSettings(gridName As String, screenResolution As String, grid As RadGrid)

@@ -10,8 +10,8 @@ Namespace Passwordstate
 
         ''' <summary>Sets the password lists of the policy back to the Default Policy (ID 1), then deletes the policy.</summary>
         Public Shared Sub DeletePasswordStrengthPolicy(passwordStrengthPolicyID As Integer)
-            Execute("UPDATE PasswordLists SET PasswordStrengthPolicyID = 1 WHERE PasswordStrengthPolicyID = @p0", passwordStrengthPolicyID)
-            Execute("DELETE FROM PasswordStrengthPolicies WHERE PasswordStrengthPolicyID = @p0", passwordStrengthPolicyID)
+            Query("UPDATE PasswordLists SET PasswordStrengthPolicyID = 1 WHERE PasswordStrengthPolicyID = @p0;
+                   DELETE FROM PasswordStrengthPolicies WHERE PasswordStrengthPolicyID = @p0", passwordStrengthPolicyID)
         End Sub
 
     End Class

@@ -1,4 +1,4 @@
-' Stand-in for Telerik UI for ASP.NET AJAX: the grid that this project's page uses, rebuilt from its
+' Stand-in for Telerik UI for ASP.NET AJAX: the grid of this project's page, built again from its
 ' data source on every request, with full postbacks.
 Namespace Telerik.Web.UI
 
@@ -9,18 +9,12 @@ Namespace Telerik.Web.UI
 
     Public Class GridItem
         Inherits TableRow
-        Implements INamingContainer, IDataItemContainer
+        Implements INamingContainer
 
         Public Property ItemIndex As Integer
         Public Property ItemType As GridItemType
         Public Property OwnerTableView As GridTableView
-        Public Property DataItem As Object Implements IDataItemContainer.DataItem
-
-        Public ReadOnly Property DataItemIndex As Integer Implements IDataItemContainer.DataItemIndex, IDataItemContainer.DisplayIndex
-            Get
-                Return ItemIndex
-            End Get
-        End Property
+        Public Property DataItem As Object
     End Class
 
     Public Class GridDataItem
@@ -52,8 +46,8 @@ Namespace Telerik.Web.UI
     Public Class GridTemplateColumn
         Inherits SettingsBase
 
-        Public Property UniqueName As String = ""
-        Public Property HeaderText As String = ""
+        Public Property UniqueName As String
+        Public Property HeaderText As String
         Public Property SortExpression As String = ""
         Public Property Visible As Boolean = True
         Public ReadOnly Property ItemStyle As New SettingsBase
@@ -71,7 +65,7 @@ Namespace Telerik.Web.UI
     Public Class GridNestedViewSettings
         Inherits SettingsBase
 
-        Public Property DataSourceID As String
+        Public Property DataSourceID As String = ""
         Public ReadOnly Property ParentTableRelation As New ArrayList
     End Class
 
@@ -80,11 +74,11 @@ Namespace Telerik.Web.UI
 
         Friend ReadOnly Items As New List(Of GridItem)
 
-        Public Property DataKeyNames As String = ""
+        Public Property DataKeyNames As String
         Public ReadOnly Property Columns As New ArrayList
         Public ReadOnly Property PagerStyle As New SettingsBase
         Public ReadOnly Property NestedViewSettings As New GridNestedViewSettings
-        ''' <summary>One Hashtable of the DataKeyNames' values for each item of the page, by ItemIndex.</summary>
+        ''' <summary>A Hashtable of the DataKeyNames' values for each item of the page, by ItemIndex.</summary>
         Public ReadOnly Property DataKeyValues As New ArrayList
         <TemplateContainer(GetType(GridItem))>
         Public Property NestedViewTemplate As ITemplate
@@ -127,63 +121,36 @@ Namespace Telerik.Web.UI
         Public ReadOnly Property FilterMenu As New GridSettings
         Public Property DataSource As Object
         Public Property AllowSorting As Boolean
-
         Public Property AllowPaging As Boolean
-            Get
-                Return If(ViewState("AllowPaging"), False)
-            End Get
-            Set(value As Boolean)
-                ViewState("AllowPaging") = value
-            End Set
-        End Property
-
-        Public Property PageSize As Integer
-            Get
-                Return If(ViewState("PageSize"), 10)
-            End Get
-            Set(value As Integer)
-                ViewState("PageSize") = value
-            End Set
-        End Property
-
+        Public Property PageSize As Integer = 10
         Public Property CurrentPageIndex As Integer
-            Get
-                Return If(ViewState("CurrentPageIndex"), 0)
-            End Get
-            Set(value As Integer)
-                ViewState("CurrentPageIndex") = value
-            End Set
-        End Property
-
-        Private Property SortExpression As String
-            Get
-                Return If(ViewState("SortExpression"), "")
-            End Get
-            Set(value As String)
-                ViewState("SortExpression") = value
-            End Set
-        End Property
-
+        Private sortExpression As String = ""
         ''' <summary>The data keys of the rows whose nested view is open, each between bars.</summary>
-        Private Property ExpandedKeys As String
-            Get
-                Return If(ViewState("ExpandedKeys"), "")
-            End Get
-            Set(value As String)
-                ViewState("ExpandedKeys") = value
-            End Set
-        End Property
-
-        ''' <summary>The row whose nested view is being bound: its MasterKeyField values go into the nested data source's select.</summary>
+        Private expandedKeys As String = ""
+        ''' <summary>The row whose nested view is being bound.</summary>
         Private nestedRow As DataRowView
+
+        Protected Overrides Function SaveViewState() As Object
+            Return New Object() {MyBase.SaveViewState(), AllowPaging, PageSize, CurrentPageIndex, sortExpression, expandedKeys}
+        End Function
+
+        Protected Overrides Sub LoadViewState(savedState As Object)
+            Dim state As Object() = savedState
+            MyBase.LoadViewState(state(0))
+            AllowPaging = state(1)
+            PageSize = state(2)
+            CurrentPageIndex = state(3)
+            sortExpression = state(4)
+            expandedKeys = state(5)
+        End Sub
 
         Protected Overrides Sub OnInit(e As EventArgs)
             MyBase.OnInit(e)
-            Dim source = TryCast(NamingContainer.FindControl(If(MasterTableView.NestedViewSettings.DataSourceID, "")), SqlDataSource)
+            Dim source = TryCast(NamingContainer.FindControl(MasterTableView.NestedViewSettings.DataSourceID), SqlDataSource)
             If source IsNot Nothing Then AddHandler source.Selecting, AddressOf SetRelationParameters
         End Sub
 
-        ''' <summary>Sets each relation's DetailKeyField parameter at the moment of the select, so that no nested view sees another row's value.</summary>
+        ''' <summary>Each relation's DetailKeyField parameter takes the nested row's MasterKeyField value as the nested view selects.</summary>
         Private Sub SetRelationParameters(sender As Object, e As SqlDataSourceSelectingEventArgs)
             For Each relation As GridRelationFields In MasterTableView.NestedViewSettings.ParentTableRelation
                 e.Command.Parameters("@" & relation.DetailKeyField).Value = nestedRow(relation.MasterKeyField)
@@ -197,8 +164,8 @@ Namespace Telerik.Web.UI
 
         Protected Overrides Sub CreateChildControls()
             RaiseEvent NeedDataSource(Me, New GridNeedDataSourceEventArgs)
-            Dim view As DataView = CType(DataSource, DataTable).DefaultView
-            view.Sort = SortExpression
+            Dim view = CType(DataSource, DataTable).DefaultView
+            view.Sort = sortExpression
             MasterTableView.Items.Clear()
             MasterTableView.DataKeyValues.Clear()
 
@@ -215,29 +182,24 @@ Namespace Telerik.Web.UI
 
             Dim size = If(AllowPaging, PageSize, Math.Max(view.Count, 1))
             Dim pageCount = Math.Max(1, (view.Count + size - 1) \ size)
-            If CurrentPageIndex >= pageCount Then CurrentPageIndex = pageCount - 1
+            CurrentPageIndex = Math.Min(CurrentPageIndex, pageCount - 1)
             For index = 0 To Math.Min(size, view.Count - CurrentPageIndex * size) - 1
                 AddItem(view(CurrentPageIndex * size + index), index)
             Next
+            If Not AllowPaging Then Return
 
-            If AllowPaging Then
-                Dim pager As New TableCell With {.ColumnSpan = header.Cells.Count}
-                AddPagerLink(pager, "&lt;", CurrentPageIndex - 1, CurrentPageIndex > 0)
-                For pageIndex = 0 To pageCount - 1
-                    AddPagerLink(pager, CStr(pageIndex + 1), pageIndex, pageIndex <> CurrentPageIndex)
-                Next
-                AddPagerLink(pager, "&gt;", CurrentPageIndex + 1, CurrentPageIndex < pageCount - 1)
-                Rows.Add(New TableFooterRow)
-                Rows(Rows.Count - 1).Cells.Add(pager)
-            End If
+            Dim pager As New TableCell With {.ColumnSpan = header.Cells.Count}
+            For pageIndex = -1 To pageCount
+                Dim target = If(pageIndex = -1, CurrentPageIndex - 1, If(pageIndex = pageCount, CurrentPageIndex + 1, pageIndex))
+                pager.Controls.Add(New LinkButton With {.ID = "Page" & pageIndex + 1, .CommandName = "Page", .CommandArgument = CStr(target),
+                    .Text = If(pageIndex = -1, "&lt;", If(pageIndex = pageCount, "&gt;", CStr(pageIndex + 1))) & " ",
+                    .Enabled = target >= 0 AndAlso target < pageCount AndAlso target <> CurrentPageIndex})
+            Next
+            Rows.Add(New TableFooterRow)
+            Rows(Rows.Count - 1).Cells.Add(pager)
         End Sub
 
-        Private Shared Sub AddPagerLink(pager As TableCell, text As String, page As Integer, enabled As Boolean)
-            pager.Controls.Add(New LinkButton With {.ID = "Page" & pager.Controls.Count, .Text = text, .CommandName = "Page", .CommandArgument = CStr(page), .Enabled = enabled})
-            pager.Controls.Add(New LiteralControl(" "))
-        End Sub
-
-        ''' <summary>Adds a row's item, and under it its nested view, open or closed, bound through the nested view's data source.</summary>
+        ''' <summary>Adds a row's item and, with a NestedViewTemplate, its nested view under it, open or closed.</summary>
         Private Sub AddItem(row As DataRowView, index As Integer)
             Dim item As New GridDataItem With {.ID = "Item" & index, .ItemIndex = index, .DataItem = row, .OwnerTableView = MasterTableView}
             Dim keys As New Hashtable
@@ -245,10 +207,9 @@ Namespace Telerik.Web.UI
                 keys(name) = row(name)
             Next
             MasterTableView.DataKeyValues.Add(keys)
-            Dim expandCell As New TableCell
-            item.CellsByName("ExpandColumn") = expandCell
             Dim template = MasterTableView.NestedViewTemplate
-            If template IsNot Nothing Then item.Cells.Add(expandCell)
+            item.CellsByName("ExpandColumn") = New TableCell
+            If template IsNot Nothing Then item.Cells.Add(item("ExpandColumn"))
             For Each column As GridTemplateColumn In MasterTableView.Columns
                 Dim cell As New TableCell With {.Visible = column.Visible}
                 column.ItemTemplate.InstantiateIn(cell)
@@ -262,8 +223,8 @@ Namespace Telerik.Web.UI
             If template Is Nothing Then Return
 
             Dim key = "|" & String.Join(",", keys.Values.Cast(Of Object)) & "|"
-            Dim open = ExpandedKeys.Contains(key)
-            expandCell.Controls.Add(New LinkButton With {.ID = "Expand", .Text = If(open, "-", "+"), .CommandName = "ExpandCollapse", .CommandArgument = key})
+            Dim open = expandedKeys.Contains(key)
+            item("ExpandColumn").Controls.Add(New LinkButton With {.ID = "Expand", .Text = If(open, "-", "+"), .CommandName = "ExpandCollapse", .CommandArgument = key})
             Dim nested As New GridNestedViewItem With {.ID = "NestedView" & index, .ItemIndex = index, .ItemType = GridItemType.NestedView,
                 .DataItem = row, .OwnerTableView = MasterTableView, .ParentItem = item, .Visible = open}
             nested.Cells.Add(New TableCell With {.ColumnSpan = item.Cells.Count})
@@ -276,16 +237,15 @@ Namespace Telerik.Web.UI
 
         ''' <summary>Sorting, paging and opening a nested view are the grid's own commands; the others reach ItemCommand.</summary>
         Protected Overrides Function OnBubbleEvent(source As Object, args As EventArgs) As Boolean
-            Dim command = TryCast(args, CommandEventArgs)
-            If command Is Nothing Then Return False
+            Dim command = CType(args, CommandEventArgs)
             Dim argument = CStr(command.CommandArgument)
             Select Case command.CommandName
                 Case "Sort"
-                    SortExpression = If(SortExpression = argument, argument & " DESC", argument)
+                    sortExpression = If(sortExpression = argument, argument & " DESC", argument)
                 Case "Page"
                     CurrentPageIndex = CInt(argument)
                 Case "ExpandCollapse"
-                    ExpandedKeys = If(ExpandedKeys.Contains(argument), ExpandedKeys.Replace(argument, ""), ExpandedKeys & argument)
+                    expandedKeys = If(expandedKeys.Contains(argument), expandedKeys.Replace(argument, ""), expandedKeys & argument)
                 Case Else
                     RaiseEvent ItemCommand(Me, New GridCommandEventArgs(command))
                     Return True

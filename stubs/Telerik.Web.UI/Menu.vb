@@ -1,15 +1,15 @@
-' Stand-in for Telerik UI for ASP.NET AJAX: the menu and combo box that this project's page uses.
+' Stand-in for Telerik UI for ASP.NET AJAX: the menu and combo box of this project's page.
 Namespace Telerik.Web.UI
 
     <ParseChildren(True)>
     Public Class RadMenu
-        Inherits WebControl
+        Inherits Panel
         Implements IPostBackEventHandler
 
         Public Event ItemClick(sender As Object, e As RadMenuEventArgs)
 
         Public ReadOnly Property Items As New ArrayList
-        Public Property OnClientItemClicking As String = ""
+        Public Property OnClientItemClicking As String
 
         ''' <summary>Every item of the tree, depth first: the postback argument is an index into it.</summary>
         Private Function AllItems(Optional group As ArrayList = Nothing) As List(Of RadMenuItem)
@@ -30,12 +30,6 @@ Namespace Telerik.Web.UI
             If item.Enabled Then RaiseEvent ItemClick(Me, New RadMenuEventArgs With {.Item = item})
         End Sub
 
-        Protected Overrides ReadOnly Property TagKey As HtmlTextWriterTag
-            Get
-                Return HtmlTextWriterTag.Div
-            End Get
-        End Property
-
         Protected Overrides Sub OnPreRender(e As EventArgs)
             MyBase.OnPreRender(e)
             SettingsBase.RegisterClientEvents(Me)
@@ -47,31 +41,18 @@ Namespace Telerik.Web.UI
 
         ''' <summary>An item with sub-items opens them; any other enabled item calls the client handler, then posts back.</summary>
         Private Sub RenderGroup(writer As HtmlTextWriter, group As ArrayList, all As List(Of RadMenuItem))
-            If group IsNot Items Then writer.AddStyleAttribute(HtmlTextWriterStyle.Display, "none")
-            writer.RenderBeginTag(HtmlTextWriterTag.Ul)
+            writer.Write(If(group Is Items, "<ul>", "<ul style=""display: none"">"))
             For Each item As RadMenuItem In group
-                writer.RenderBeginTag(HtmlTextWriterTag.Li)
-                If item.Items.Count > 0 Then
-                    writer.AddAttribute(HtmlTextWriterAttribute.Onclick, "var g = this.nextElementSibling.style; g.display = g.display ? '' : 'none';")
-                ElseIf item.Enabled Then
-                    writer.AddAttribute(HtmlTextWriterAttribute.Onclick, String.Format("if (radClientEvent(document.getElementById('{0}'), '{1}', '{2}', '{3}')) {{ {4} }}",
-                        ClientID, OnClientItemClicking, HttpUtility.JavaScriptStringEncode(item.Text), HttpUtility.JavaScriptStringEncode(item.Value),
-                        If(item.PostBack, Page.ClientScript.GetPostBackEventReference(Me, CStr(all.IndexOf(item))), "")))
-                Else
-                    writer.AddAttribute(HtmlTextWriterAttribute.Class, "rmDisabled")
-                End If
-                writer.RenderBeginTag(HtmlTextWriterTag.A)
-                If item.ImageUrl <> "" Then
-                    writer.AddAttribute(HtmlTextWriterAttribute.Src, ResolveClientUrl(item.ImageUrl))
-                    writer.RenderBeginTag(HtmlTextWriterTag.Img)
-                    writer.RenderEndTag()
-                End If
-                writer.WriteEncodedText(item.Text)
-                writer.RenderEndTag()
+                Dim click = If(item.Items.Count > 0, "var g = this.nextElementSibling.style; g.display = g.display ? '' : 'none';",
+                    If(Not item.Enabled, "", String.Format("if (radClientEvent(this.closest('div'), '{0}', '{1}', '{2}')) {{ {3} }}",
+                        OnClientItemClicking, HttpUtility.JavaScriptStringEncode(item.Text), HttpUtility.JavaScriptStringEncode(item.Value),
+                        If(item.PostBack, Page.ClientScript.GetPostBackEventReference(Me, CStr(all.IndexOf(item))), ""))))
+                writer.Write("<li><a onclick=""{0}"" style=""color: {1}"">{2}{3}</a>", HttpUtility.HtmlAttributeEncode(click), If(item.Enabled, "inherit", "gray"),
+                    If(item.ImageUrl = "", "", "<img src=""" & ResolveClientUrl(item.ImageUrl) & """ />"), HttpUtility.HtmlEncode(item.Text))
                 If item.Items.Count > 0 Then RenderGroup(writer, item.Items, all)
-                writer.RenderEndTag()
+                writer.Write("</li>")
             Next
-            writer.RenderEndTag()
+            writer.Write("</ul>")
         End Sub
     End Class
 
@@ -101,7 +82,7 @@ Namespace Telerik.Web.UI
 
         Public ReadOnly Property Items As New ArrayList
         Public Property AutoPostBack As Boolean
-        Public Property OnClientSelectedIndexChanging As String = ""
+        Public Property OnClientSelectedIndexChanging As String
 
         Private Property SelectedIndex As Integer
             Get
@@ -114,11 +95,11 @@ Namespace Telerik.Web.UI
 
         Public Property SelectedValue As String
             Get
-                Return CType(Items(SelectedIndex), RadComboBoxItem).Value
+                Return Items(SelectedIndex).Value
             End Get
             Set(value As String)
                 For index = 0 To Items.Count - 1
-                    If CType(Items(index), RadComboBoxItem).Value = value Then SelectedIndex = index
+                    If Items(index).Value = value Then SelectedIndex = index
                 Next
             End Set
         End Property
@@ -141,17 +122,13 @@ Namespace Telerik.Web.UI
         ''' <summary>A select whose change calls the client handler, then posts back unless it was cancelled.</summary>
         Protected Overrides Sub Render(writer As HtmlTextWriter)
             AddAttributesToRender(writer)
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID)
-            writer.AddAttribute(HtmlTextWriterAttribute.Onchange, String.Format("if (radClientEvent(this, '{0}', this.options[this.selectedIndex].text, this.value)) {{ {1} }} else {{ this.selectedIndex = {2}; }}",
+            writer.AddAttribute("name", UniqueID)
+            writer.AddAttribute("onchange", String.Format("if (radClientEvent(this, '{0}', this.options[this.selectedIndex].text, this.value)) {{ {1} }} else {{ this.selectedIndex = {2}; }}",
                 OnClientSelectedIndexChanging, If(AutoPostBack, Page.ClientScript.GetPostBackEventReference(Me, ""), ""), SelectedIndex))
-            writer.RenderBeginTag(HtmlTextWriterTag.Select)
+            writer.RenderBeginTag("select")
             For index = 0 To Items.Count - 1
-                Dim item As RadComboBoxItem = Items(index)
-                writer.AddAttribute(HtmlTextWriterAttribute.Value, item.Value)
-                If index = SelectedIndex Then writer.AddAttribute(HtmlTextWriterAttribute.Selected, "selected")
-                writer.RenderBeginTag(HtmlTextWriterTag.Option)
-                writer.WriteEncodedText(item.Text)
-                writer.RenderEndTag()
+                writer.Write("<option value=""{0}""{1}>{2}</option>", HttpUtility.HtmlAttributeEncode(Items(index).Value),
+                    If(index = SelectedIndex, " selected=""selected""", ""), HttpUtility.HtmlEncode(Items(index).Text))
             Next
             writer.RenderEndTag()
         End Sub
@@ -162,8 +139,8 @@ Namespace Telerik.Web.UI
 
         Private itemValue As String
 
-        Public Property Text As String = ""
-        Public Property ImageUrl As String = ""
+        Public Property Text As String
+        Public Property ImageUrl As String
 
         Public Property Value As String
             Get
