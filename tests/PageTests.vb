@@ -82,13 +82,12 @@ Public Class PageTests
 
     <Fact>
     Public Sub ListShowsEveryPolicyWithItsStrengthAsText()
-        AddPolicy(2, "Banking", 0)
-        AddPolicy(3, "Email", 1)
-        AddPolicy(4, "Servers", 3)
-        AddPolicy(5, "Vault", 4)
+        For compliance = 0 To 4
+            AddPolicy(compliance + 2, "Policy " & compliance, compliance)
+        Next
         OpenAs("admin")
         Assert.Contains(".BaseColor", page)
-        Assert.Contains("title=""About Banking""", page)
+        Assert.Contains("title=""About Policy 4""", page)
         For Each strength In {"Very Poor", "Weak", "Average", "Strong", "Excellent"}
             Assert.Contains("<td>" & strength & "</td>", page)
         Next
