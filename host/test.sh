@@ -2,7 +2,10 @@
 # Installs what is missing, builds and starts the site, then runs the tests against it.
 set -e
 cd "$(dirname "$0")/.."
-apt-get update -qq
-DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-fastcgi-server4 nginx-light libmono-sqlite4.0-cil sqlite3 > /dev/null
+packages="mono-fastcgi-server4 nginx-light libmono-sqlite4.0-cil sqlite3"
+dpkg -s $packages > /dev/null 2>&1 || {
+    apt-get update -qq
+    DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $packages > /dev/null
+}
 ./host/start.sh
 dotnet test tests/Tests.vbproj
