@@ -7,10 +7,11 @@ port=${PORT:-8080}
 dotnet build src/App.vbproj -nologo -v q
 dotnet build stubs/Host/Host.vbproj -nologo -v q
 [ -f src/App_Data/Passwordstate.db ] || sqlite3 src/App_Data/Passwordstate.db < src/App_Data/Passwordstate.sql
-pkill -f fastcgi-mono-server4 || true
+pkill -f fastcgi-mono-server4 && while pgrep -f fastcgi-mono-server4 > /dev/null; do sleep 0.2; done
 [ -f /tmp/pstrength-nginx.pid ] && nginx -s stop -c /tmp/pstrength-nginx.conf 2>/dev/null || true
 export PATH=$root/stubs:$PATH
 nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 < /dev/null > /tmp/pstrength-mono.log 2>&1 &
 sed "s#ROOT#$root/src#; s#PORT#$port#" host/nginx.conf > /tmp/pstrength-nginx.conf
 nginx -c /tmp/pstrength-nginx.conf < /dev/null > /dev/null 2>&1
+for attempt in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$port/signin.aspx" && break || sleep 0.5; done
 echo "http://127.0.0.1:$port/admin/pstrength/Default.aspx"

@@ -75,9 +75,10 @@ Public Class PageTests
     Private Sub Rewrite(file As String, text As String)
         IO.File.WriteAllText(file, text)
         Threading.Thread.Sleep(1000)
-        While Send("/signin.aspx").StatusCode <> Net.HttpStatusCode.OK
+        For attempt = 1 To 60
+            If Send("/signin.aspx").IsSuccessStatusCode Then Exit For
             Threading.Thread.Sleep(500)
-        End While
+        Next
     End Sub
 
     <Fact>
