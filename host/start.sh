@@ -6,7 +6,7 @@ root=$PWD
 port=${PORT:-8080}
 dotnet build src/App.vbproj -nologo -v q
 dotnet build stubs/Host/Host.vbproj -nologo -v q
-[ -f src/App_Data/Passwordstate.db ] || sqlite3 src/App_Data/Passwordstate.db < src/App_Data/Passwordstate.sql
+[ -f src/App_Data/site.db ] || sqlite3 src/App_Data/site.db < src/App_Data/schema.sql
 pkill -f fastcgi-mono-server4 && while pgrep -f fastcgi-mono-server4 > /dev/null; do sleep 0.2; done
 [ -f /tmp/pstrength-nginx.pid ] && nginx -s stop -c /tmp/pstrength-nginx.conf 2>/dev/null || true
 export PATH=$root/stubs:$PATH

@@ -19,7 +19,7 @@ Public Class PageTests
     End Sub
 
     Private Shared Function Db(sql As String, ParamArray values() As Object) As Object
-        Using connection As New SqliteConnection("Data Source=" & Path.Combine(Root, "src/App_Data/Passwordstate.db"))
+        Using connection As New SqliteConnection("Data Source=" & Path.Combine(Root, "src/App_Data/site.db"))
             connection.Open()
             Dim command = connection.CreateCommand()
             command.CommandText = sql
