@@ -237,7 +237,8 @@ Namespace Telerik.Web.UI
 
         ''' <summary>Sorting, paging and opening a nested view are the grid's own commands; the others reach ItemCommand.</summary>
         Protected Overrides Function OnBubbleEvent(source As Object, args As EventArgs) As Boolean
-            Dim command = CType(args, CommandEventArgs)
+            Dim command = TryCast(args, CommandEventArgs)
+            If command Is Nothing Then Return False
             Dim argument = CStr(command.CommandArgument)
             Select Case command.CommandName
                 Case "Sort"
