@@ -116,15 +116,15 @@ Inherits System.Web.UI.Page
         ' change.
         GridActionsComboBox.SelectedValue = "Grid Layout Actions..."
 
-        Dim sb As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(CType(Me, System.Web.UI.Page), Me.GetType(), "runJavaScript", sb.ToString(), True)
+        Dim script As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
 
     End Sub
 
     Protected Sub RadMenu1_ItemClick( ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
 
         ' The value holds the policy ID that ItemDataBound stores, so element 0 is the ID.
-        Dim arrMenuItemValue() As String = e.Item.Value.ToString.Split("¿"c)
+        Dim arrMenuItemValue() As String = e.Item.Value.Split("¿"c)
         Dim menuItemSelected As String = e.Item.Text
 
         If menuItemSelected = "Delete Policy" Then
@@ -136,21 +136,21 @@ Inherits System.Web.UI.Page
 
     Protected Sub RadGrid1_ItemDataBound(sender As Object, e As Telerik.Web.UI.GridItemEventArgs) Handles RadGrid1.ItemDataBound
         If TypeOf e.Item Is Telerik.Web.UI.GridDataItem Then
-            Dim menuCell As RadMenu = CType(e.Item.FindControl("RadMenu1"), RadMenu)
+            Dim actionsMenu As RadMenu = CType(e.Item.FindControl("RadMenu1"), RadMenu)
             ' The data keys are looked up by item index, so PasswordStrengthPolicyID must be one
             ' of the grid's data key names.
             Dim dataItemHashTable As Hashtable = CType(CType(e.Item, Telerik.Web.UI.GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), Hashtable)
             Dim menuItemValue As String = dataItemHashTable.Item("PasswordStrengthPolicyID").ToString()
-            menuCell.FindItemByText("Delete Policy").Value = menuItemValue
+            actionsMenu.FindItemByText("Delete Policy").Value = menuItemValue
 
             If menuItemValue = "1" Then ' temporary fix 
-                menuCell.FindItemByText("Delete Policy").Enabled = False
+                actionsMenu.FindItemByText("Delete Policy").Enabled = False
             End If
 
             ' Delete is also disabled on each row on a passive node, matching the disabled add
             ' link.
             If Session("PassiveNode") = True Then
-                menuCell.FindItemByText("Delete Policy").Enabled = False
+                actionsMenu.FindItemByText("Delete Policy").Enabled = False
             End If
         End If
     End Sub
@@ -166,7 +166,6 @@ Inherits System.Web.UI.Page
     Protected Function GetPasswordStrengthText(PasswordStrengthCompliance As String) As String
 
         Dim passwordStrength As String = ""
-        Dim passwordStrengthCategoryValue As String = ""
 
         ' Values outside 0 to 4 leave the text empty.
         Select Case PasswordStrengthCompliance
@@ -192,12 +191,11 @@ Inherits System.Web.UI.Page
     ''' </summary>
     Protected Sub RadGrid1_PreRender(sender As Object, e As EventArgs) Handles RadGrid1.PreRender
 
-        Dim items() As GridItem = RadGrid1.MasterTableView.GetItems( GridItemType.NestedView )
-        For Each nestedGridItem As GridNestedViewItem In items
+        For Each nestedGridItem As GridNestedViewItem In RadGrid1.MasterTableView.GetItems( GridItemType.NestedView )
 
-            Dim PasswordStrengthCompliance As Label = CType(nestedGridItem.FindControl("Label1"), Label)
+            Dim policyIDLabel As Label = CType(nestedGridItem.FindControl("Label1"), Label)
 
-            If PasswordStrengthCompliance.Text = "" Then
+            If policyIDLabel.Text = "" Then
                 Dim item As GridDataItem = nestedGridItem.ParentItem
                 Dim cell As TableCell = item("ExpandColumn")
                 cell.Controls.Clear()
