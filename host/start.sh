@@ -7,7 +7,8 @@ port=${PORT:-8080}
 dotnet build src/App.vbproj -nologo -v q
 dotnet build stubs/Host/Host.vbproj -nologo -v q
 [ -f src/App_Data/site.db ] || sqlite3 src/App_Data/site.db < src/App_Data/schema.sql
-pkill -f fastcgi-mono-server4 && while pgrep -f fastcgi-mono-server4 > /dev/null; do sleep 0.2; done
+# An ending process leaves pgrep's sight before it frees the port: wait until it is gone.
+for pid in $(pgrep -f fastcgi-mono-server4); do kill $pid; while kill -0 $pid 2> /dev/null; do sleep 0.2; done; done
 [ -f /tmp/pstrength-nginx.pid ] && nginx -s stop -c /tmp/pstrength-nginx.conf 2>/dev/null || true
 export PATH=$root/stubs:$PATH
 nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 < /dev/null > /tmp/pstrength-mono.log 2>&1 &
