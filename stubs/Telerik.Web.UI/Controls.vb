@@ -6,26 +6,11 @@ Namespace Telerik.Web.UI
     Public Class SettingsBase
         Implements IAttributeAccessor
 
-        Private Const ClientEventScript As String =
-            "function radClientEvent(element, handler, text, value) {" &
-            " var args = { cancel: false, set_cancel: function (c) { this.cancel = c; }," &
-            " get_item: function () { return { get_text: function () { return text; }, get_value: function () { return value; } }; } };" &
-            " var sender = { findItemByValue: function () { return { close: function () {" &
-            " element.querySelectorAll('ul ul').forEach(function (g) { g.style.display = 'none'; }); } }; } };" &
-            " if (handler) window[handler](sender, args);" &
-            " return !args.cancel; }"
-
         Public Function GetAttribute(key As String) As String Implements IAttributeAccessor.GetAttribute
             Return Nothing
         End Function
 
         Public Sub SetAttribute(key As String, value As String) Implements IAttributeAccessor.SetAttribute
-        End Sub
-
-        ''' <summary>Registers the client event function and the postback script for a control.</summary>
-        Friend Shared Sub RegisterClientEvents(control As Control)
-            control.Page.ClientScript.RegisterClientScriptBlock(GetType(SettingsBase), "radClientEvent", ClientEventScript, True)
-            control.Page.ClientScript.GetPostBackEventReference(control, "")
         End Sub
     End Class
 
@@ -37,8 +22,24 @@ Namespace Telerik.Web.UI
         Inherits Panel
     End Class
 
+    ''' <summary>Registers, once for the page, the client event function of the menus and combo boxes and the postback script.</summary>
     Public Class RadScriptManager
         Inherits ScriptManager
+
+        Private Const ClientEventScript As String =
+            "function radClientEvent(element, handler, text, value) {" &
+            " var args = { cancel: false, set_cancel: function (c) { this.cancel = c; }," &
+            " get_item: function () { return { get_text: function () { return text; }, get_value: function () { return value; } }; } };" &
+            " var sender = { findItemByValue: function () { return { close: function () {" &
+            " element.querySelectorAll('ul ul').forEach(function (g) { g.style.display = 'none'; }); } }; } };" &
+            " if (handler) window[handler](sender, args);" &
+            " return !args.cancel; }"
+
+        Protected Overrides Sub OnPreRender(e As EventArgs)
+            MyBase.OnPreRender(e)
+            Page.ClientScript.RegisterClientScriptBlock(GetType(RadScriptManager), "radClientEvent", ClientEventScript, True)
+            Page.ClientScript.GetPostBackEventReference(Me, "")
+        End Sub
     End Class
 
     ''' <summary>Keeps its AJAX settings and renders nothing: every request is a full postback.</summary>

@@ -30,11 +30,6 @@ Namespace Telerik.Web.UI
             If item.Enabled Then RaiseEvent ItemClick(Me, New RadMenuEventArgs With {.Item = item})
         End Sub
 
-        Protected Overrides Sub OnPreRender(e As EventArgs)
-            MyBase.OnPreRender(e)
-            SettingsBase.RegisterClientEvents(Me)
-        End Sub
-
         Protected Overrides Sub RenderContents(writer As HtmlTextWriter)
             RenderGroup(writer, Items, AllItems())
         End Sub
@@ -112,11 +107,6 @@ Namespace Telerik.Web.UI
 
         Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
             RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs)
-        End Sub
-
-        Protected Overrides Sub OnPreRender(e As EventArgs)
-            MyBase.OnPreRender(e)
-            SettingsBase.RegisterClientEvents(Me)
         End Sub
 
         ''' <summary>A select whose change calls the client handler, then posts back unless it was cancelled.</summary>
